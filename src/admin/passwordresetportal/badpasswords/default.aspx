@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="default.aspx.vb" Inherits="admin_passwordresetportal_badpasswords_default" ViewStateEncryptionMode="Always" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="default.aspx.vb" Inherits="admin_passwordresetportal_badpasswords_default" ViewStateEncryptionMode="Always" %>
 
 <!DOCTYPE html>
 
@@ -111,7 +111,7 @@
                             <Items>
                                 <telerik:RadMenuItem GroupSettings-OffsetY="2" GroupSettings-OffsetX="1" PostBack="false" style="height:18px; margin-top: -2px; cursor: pointer;" ImageUrl="~/images/action3.png" HoveredImageUrl="~/images/action3_hover.png" ExpandedImageUrl="~/images/action3_expanded.png">
                                     <Items>
-                                        <telerik:RadMenuItem FocusedCssClass="BaseColor" Text="Delete Bad Password" ImageUrl="~/images/black-delete-16.png" style="cursor: pointer;"></telerik:RadMenuItem>
+                                        <telerik:RadMenuItem runat="server" FocusedCssClass="BaseColor" Text="Delete Bad Password" Value='<%# Eval("BadPasswordID") %>' ImageUrl="~/images/black-delete-16.png" style="cursor: pointer;"></telerik:RadMenuItem>
                                     </Items>
                                 </telerik:RadMenuItem>
                             </Items>
