@@ -55,15 +55,7 @@ Namespace Telerik.Web.UI
 
     Public Class GridTableView
         Inherits GridSettings
-        Private ReadOnly grid As RadGrid
-        Public Sub New(grid As RadGrid)
-            Me.grid = grid
-        End Sub
-        Public ReadOnly Property Columns As DataControlFieldCollection
-            Get
-                Return grid.Columns
-            End Get
-        End Property
+        Public ReadOnly Property Columns As New DataControlFieldCollection
     End Class
 
     Public Class GridGroupingSettings
@@ -104,16 +96,21 @@ Namespace Telerik.Web.UI
 
         Private bound As Boolean
         Public Event NeedDataSource As EventHandler(Of GridNeedDataSourceEventArgs)
-        Public ReadOnly Property MasterTableView As GridTableView
+        Public ReadOnly Property MasterTableView As New GridTableView
         Public ReadOnly Property GroupingSettings As New GridGroupingSettings
         Public ReadOnly Property ClientSettings As New GridClientSettings
         Public ReadOnly Property FilterMenu As New GridFilterMenu
         Public Property AllowFilteringByColumn As Boolean
 
         Public Sub New()
-            MasterTableView = New GridTableView(Me)
             ShowHeaderWhenEmpty = True
         End Sub
+
+        Public Overrides ReadOnly Property Columns As DataControlFieldCollection
+            Get
+                Return MasterTableView.Columns
+            End Get
+        End Property
 
         Public Property CurrentPageIndex As Integer
             Get

@@ -1,6 +1,3 @@
-Imports Npgsql
-Imports Telerik.Web.UI
-
 Namespace PasswordState
 
     Public Module Common
