@@ -1,6 +1,4 @@
-' Stand-in for the Telerik UI for ASP.NET AJAX controls that the bad passwords page uses, written from
-' the page's markup and code alone. There is no AJAX: every postback is a full one. Looks-only settings
-' of the markup (skins, animations, resizing, reordering) fall into the controls' attributes.
+' Stand-in for the Telerik UI for ASP.NET AJAX controls that the bad passwords page uses, with no AJAX.
 <Assembly: WebResource("Telerik.Web.UI.Skins.Metro.Common.radActionsSprite.png", "image/png")>
 
 Namespace Telerik.Web

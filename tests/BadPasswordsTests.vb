@@ -40,16 +40,15 @@ Public Class BadPasswordsTests
     End Sub
 
     ' Signs in new sessions until the page shows Add as the PassiveNode setting says.
-    Private Shared Function OpenAsNode(passive As Boolean) As String
-        Dim html = ""
+    Private Shared Function OpenAsNode(passive As Boolean) As Browser
+        Dim browser As Browser
         For attempt = 1 To 60
-            Dim browser As New Browser()
+            browser = New Browser()
             browser.SignIn("admin")
-            html = browser.Open(Page)
-            If LinkClass(html, "AddButton") = If(passive, "stLink_Disabled", "stLink") Then Exit For
+            If LinkClass(browser.Open(Page), "AddButton") = If(passive, "stLink_Disabled", "stLink") Then Exit For
             Threading.Thread.Sleep(1000)
         Next
-        Return html
+        Return browser
     End Function
 
     <Fact>
@@ -65,10 +64,13 @@ Public Class BadPasswordsTests
         Dim original = IO.File.ReadAllText(config)
         Try
             IO.File.WriteAllText(config, original.Replace("""PassiveNode"" value=""false""", """PassiveNode"" value=""true"""))
-            Dim html = OpenAsNode(True)
+            Dim node = OpenAsNode(True)
+            Dim html = node.Html
             Assert.Equal("stLink_Disabled", LinkClass(html, "AddButton"))
             Assert.Matches("<select[^>]*disabled", html)
             Assert.Equal("stLink", LinkClass(html, "ImportButton"))
+            node.PostBack("BadPasswordsDatabase_1", "BadPasswordsDatabase", "Pwned")
+            Assert.Equal("stLink_Disabled", LinkClass(node.PostBack("BadPasswordsDatabase_0", "BadPasswordsDatabase", "Bad Passwords"), "AddButton"))
         Finally
             IO.File.WriteAllText(config, original)
             OpenAsNode(False)

@@ -39,7 +39,6 @@ Public Class Browser
         Return Html
     End Function
 
-    ' Runs the SQL on the site's database with the values as its parameters @p0, @p1, ...
     Public Shared Function Sql(text As String, ParamArray values() As Object) As DataTable
         Dim command As New NpgsqlCommand(text, New NpgsqlConnection("Host=localhost;Database=backend;Username=backend;Password=backend"))
         For i = 0 To values.Length - 1

@@ -146,6 +146,12 @@ Partial Class admin_passwordresetportal_badpasswords_default
 
         EnableDisableControls()
 
+        If Session("PassiveNode") = True Then
+            AddButton.Enabled = False
+            AddButton.OnClientClick = Nothing
+            AddButton.CssClass = "stLink_Disabled"
+        End If
+
         Dim msg As String = "displayPopupMessage('Setting Successfully Saved.');"
         ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", msg.ToString, True)
     End Sub
