@@ -78,7 +78,7 @@ Partial Class admin_passwordresetportal_badpasswords_default
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
         Dim msg As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", msg.ToString, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", msg, True)
 
     End Sub
 
@@ -86,10 +86,9 @@ Partial Class admin_passwordresetportal_badpasswords_default
 
         ' The item value holds fields joined by "¿"; the first one is the entry passed to the
         ' delete.
-        Dim strArray() As String = e.Item.Value.ToString.Split("¿")
-        Dim strText As String = e.Item.Text
+        Dim strArray() As String = e.Item.Value.Split("¿")
 
-        Select Case strText
+        Select Case e.Item.Text
 
             Case "Delete Bad Password"
                 PasswordResetPortal.BadPassword.DeleteBadPassword(strArray(0))
@@ -153,7 +152,7 @@ Partial Class admin_passwordresetportal_badpasswords_default
         End If
 
         Dim msg As String = "displayPopupMessage('Setting Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", msg.ToString, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", msg, True)
     End Sub
 
     Public Sub EnableDisableControls()
